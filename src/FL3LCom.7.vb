@@ -58,9 +58,9 @@ Partial Module FL3LCom
 
 #Region "使用ファイルデータの追加"
     ''' <summary>
-    ''' UFileA(0) holds the new path, which moves to position 1. If it already sits at position kk
-    ''' &gt;= 2, entries 0..kk-1 shift up over it. Otherwise all shift and entry 6 drops off. For
-    ''' example, [A, B, C] with B new gives [B, A, C].
+    ''' UFileA(0) holds the new path, which moves to position 1. If it already sits at position kk,
+    ''' entries 0..kk-1 shift up over it. Otherwise all shift and entry 6 drops off. For example,
+    ''' [A, B, C] with B new gives [B, A, C], and with A new stays [A, B, C].
     ''' </summary>
     Public Sub UFileAddA()
 
@@ -68,7 +68,7 @@ Partial Module FL3LCom
 
         Ndim = 6
         kc = 0
-        For kk = 2 To Ndim
+        For kk = 1 To Ndim
             If UFileA(kk) = UFileA(0) Then
                 For ik = kk - 1 To 0 Step -1
                     UFileA(ik + 1) = UFileA(ik)

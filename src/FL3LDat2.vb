@@ -113,7 +113,10 @@ Public Class FL3LDat2
 
         Dtx = dtt
 
+        ' Mono's grid fails to size columns while it binds, so they are sized right after.
+        DataGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGrid1.DataSource = Dtx
+        DataGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
         DataGrid1.FirstDisplayedScrollingRowIndex = Inum
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
 

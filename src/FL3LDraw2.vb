@@ -90,7 +90,10 @@ Public Class FL3LDraw2
         drz(5) = Str(0)
         Dt.Rows.Add(drz)
         Dtx = Dt
+        ' Mono's grid fails to size columns while it binds, so they are sized right after.
+        DataGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGrid1.DataSource = Dtx
+        DataGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
     End Sub
 
     ''' <summary>

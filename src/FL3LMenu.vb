@@ -146,9 +146,9 @@ Partial Public Class FL3LMenu
                 Exit Sub
             End If
         End If
-        ' FL3LPost serves both menus; KindPost 0 here and 1 in MenuAnim select which it does.
+        ' FL3LPos5 serves both menus; KindPost 0 here and 1 in MenuAnim select which it does.
         KindPost = 0
-        Dim c2 As FL3LPost = New FL3LPost
+        Dim c2 As FL3LPos5 = New FL3LPos5
         c2.Show()
     End Sub
 
@@ -212,7 +212,7 @@ Partial Public Class FL3LMenu
             End If
         End If
         KindPost = 1
-        Dim c2 As FL3LPost = New FL3LPost
+        Dim c2 As FL3LPos5 = New FL3LPos5
         c2.Show()
     End Sub
 

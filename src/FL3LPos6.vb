@@ -1388,7 +1388,7 @@ Public Class FL3LPos6
         ' Prints the bitmap at scale 1 at a fixed 600 × 450, without the screen zoom or pan.
         Gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
 
-        Gr.Dispose()
+        ' e.Graphics belongs to the print controller, which still ends the page with it.
     End Sub
 
     Private Sub FL3LPos6_Activated(sender As Object, e As EventArgs) Handles Me.Activated
