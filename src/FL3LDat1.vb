@@ -322,7 +322,7 @@ Public Class FL3LDat1
       Catch
         If ifile = 1 Then Ftdmp2 = "Flow3DLiq構造ファイルが間違っています！" _
             Else Ftdmp2 = "Flow3DLiq結果ファイルが間違っています！"
-        MsgBox("入力エラー", MsgBoxStyle.OkOnly, Ftdmp2) : ic = 1
+        MsgBox(Ftdmp2, MsgBoxStyle.OkOnly, "入力エラー") : ic = 1
       End Try
       '
       If ifile = 1 And ic > 0 Then Exit For

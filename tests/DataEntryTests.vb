@@ -37,6 +37,19 @@ Public Class DataEntryTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub AStructureFileThatCannotBeReadIsReportedAndTheGridDoesNotOpen()
+        Run(Sub()
+                Nflow = 0
+                Dim d As New FL3LDat1
+                d.Show()
+                Dim said As List(Of String) = Answer("OK")
+                EnterData("none", d.RadioButton3, "0", d)
+                Assert.Equal({"入力エラー"}, said)
+                Assert.Empty(Application.OpenForms.OfType(Of FL3LDat2)())
+            End Sub)
+    End Sub
+
     <Theory>
     <InlineData("visc")>
     <InlineData("visct")>
