@@ -1,27 +1,28 @@
 Public Class AnalDat6
 
     ''' <summary>
-    ''' InOut 0 reads the settings file Fm (and the structure file it names), InOut 1 saves to it.
-    ''' Either way the file then heads the recent-file list.
+    ''' InOut 0 reads the settings file named in TextBox1 (and the structure file it names), InOut 1
+    ''' saves to it. Only when that went through does Fm take the name and head the recent-file list.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim Fbak As String = ""
-        Fm = TextBox1.Text
+        Dim Fnew As String = TextBox1.Text
         Try
             If InOut = 0 Then
-                DfileInputU(Fm)
+                DfileInputU(Fnew)
             Else
                 ' With the backup option on, the file about to be overwritten is kept as .bak.
-                If KdataBackup > 0 And IO.File.Exists(Fm) Then
-                    FileName(Fm, Fbak)
-                    IO.File.Copy(Fm, Fbak & ".bak", True)
+                If KdataBackup > 0 And IO.File.Exists(Fnew) Then
+                    FileName(Fnew, Fbak)
+                    IO.File.Copy(Fnew, Fbak & ".bak", True)
                 End If
-                DfileOutU(Fm)
+                DfileOutU(Fnew)
             End If
         Catch ex As Exception
-            MsgBox(Fm & " を開けません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+            MsgBox(Fnew & " を開けません！", MsgBoxStyle.OkOnly, "ファイルエラー")
             Exit Sub
         End Try
+        Fm = Fnew
         UFileA(0) = Fm
         UFileAddA()
         KnewUFileA = 1

@@ -94,9 +94,9 @@ c200:
         If (Mstat > 0) Then
             errmsg = ""
             itmp1 = 0
-            ' Only the upper bound against Ntime is checked here.
+            ' The step must lie between 1 and Ntime.
             Ktime = CType(Val(TextBox2.Text), Integer)
-            If (Ktime > Ntime) Then
+            If (Ktime < 1 Or Ktime > Ntime) Then
                 errmsg = "指定の計算メッシュ番号がオーバーです！"
                 itmp1 = 1
             End If

@@ -41,12 +41,13 @@ Public Class PathLineTests
     End Sub
 
     <Fact>
-    Public Sub TransientResultsAreReadAtTheChosenStepAndAStepPastTheLastIsRefused()
+    Public Sub TransientResultsAreReadAtTheChosenStepAndAStepBelowOneOrPastTheLastIsRefused()
         Run(Sub()
                 LoadSample("visct")
-                Dim said As List(Of String) = Answer("OK")
+                Dim said As List(Of String) = Answer("OK", "OK")
                 Specify(0, "3")
-                Assert.Equal({"入力エラー"}, said)
+                Specify(0, "0")
+                Assert.Equal({"入力エラー", "入力エラー"}, said)
                 Assert.Empty(Application.OpenForms.OfType(Of FL3LPos6)())
 
                 Specify(0, "2")

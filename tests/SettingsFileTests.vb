@@ -1,12 +1,11 @@
 Public Class SettingsFileTests
 
-    ''' <summary>AnalDat6 in mode InOut on file name, its 設定 pressed.</summary>
+    ''' <summary>AnalDat6 in mode InOut, file name typed in, its 設定 pressed.</summary>
     Private Shared Function Dialog(mode As Integer, name As String) As AnalDat6
         InOut = mode
-        Fm = name
         Dim d As New AnalDat6
         d.Show()
-        Assert.Equal(name, d.TextBox1.Text)
+        d.TextBox1.Text = name
         d.Button1.PerformClick()
         Return d
     End Function
@@ -73,6 +72,7 @@ Public Class SettingsFileTests
                 Dim d As AnalDat6 = Dialog(0, Path.Combine(DirOpen, "none.dat"))
                 Assert.Equal({"ファイルエラー"}, said)
                 Assert.False(d.IsDisposed)
+                Assert.Equal(name, Fm)
             End Sub)
     End Sub
 
