@@ -69,8 +69,8 @@ Partial Module FL3LCom
 
     ''' <summary>
     ''' Skips three lines, then takes Mstat from field 1 of the fourth. When Mstat &gt; 0, the next
-    ''' line supplies TimeMax from field 1 and Ntime from field 3. The file must contain a line
-    ''' reading exactly 等温流 (KindTherm 0) or 非等温流 (KindTherm 1).
+    ''' line supplies TimeMax from field 1 and Ntime from field 3. A line reading exactly 等温流
+    ''' sets KindTherm 0 and 非等温流 sets 1; without either, the search stops at the end of the file.
     ''' </summary>
     Public Sub CfileIn1U(ByVal fxx As String)
 
@@ -91,7 +91,7 @@ Partial Module FL3LCom
             Ntime = CInt(list(3))
         End If
 
-        While (1)
+        While Not frid.EndOfStream
             astf = frid.ReadLine()
             If astf = "等温流" Then
                 KindTherm = 0

@@ -5,9 +5,8 @@ Partial Module FL3LCom
 #Region "構造データファイルの読み込み/複数同時入力"
     ''' <summary>
     ''' Reads the structure file. Its header must name Flow3DLiq, and only hexahedral elements
-    ''' (KindElem 0) are accepted. A rejected file shows a message and returns normally without
-    ''' throwing, so DfileInputU's Catch does not see it. The mesh arrays then keep their earlier
-    ''' contents.
+    ''' (KindElem 0) are accepted. A rejected file shows a message and throws, so that the caller's
+    ''' Catch stops the load. The mesh arrays then keep their earlier contents.
     ''' </summary>
     Public Sub DfileInput2U(ByVal fxx As String)
 
@@ -23,12 +22,12 @@ Partial Module FL3LCom
         If list(0) <> "プログラム名" Then
             MsgBox("本ソフトのUTF-8データファイルとは違います！", MsgBoxStyle.OkOnly, "データエラー")
             frid.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
         End If
         If list(1) <> "Flow3DLiq" Then
             MsgBox("データファイルが違います！", MsgBoxStyle.OkOnly, "データエラー")
             frid.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
         End If
 
         list = frid.ReadLine().Split(",")
@@ -39,8 +38,10 @@ Partial Module FL3LCom
             mm = 20
         Else
             MsgBox("六面体要素以外は使用できません！", MsgBoxStyle.OkOnly, "データエラー")
+            ' The mesh kept from before is of hexahedra, the only kind ever accepted.
+            KindElem = 0
             frid.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
 
         End If
 
@@ -206,7 +207,8 @@ Partial Module FL3LCom
 #Region "構造データファイルの読み込み"
     ''' <summary>
     ''' Reads the flow-line settings file, whose header must name Flow3DLine, and then loads the
-    ''' structure file it names.
+    ''' structure file it names. A file refused here, or a structure file that cannot be loaded, is
+    ''' reported and thrown on, so that the caller does not take the read as done.
     ''' </summary>
     Public Sub DfileInputU(ByVal fxx As String)
 
@@ -221,12 +223,12 @@ Partial Module FL3LCom
         If list(0) <> "プログラム名" Then
             MsgBox("本ソフトのUTF-8データファイルとは違います！", MsgBoxStyle.OkOnly, "データエラー")
             fid.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
         End If
         If list(1) <> "Flow3DLine" Then
             MsgBox("データファイルが違います！", MsgBoxStyle.OkOnly, "データエラー")
             fid.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
         End If
 
         Title = fid.ReadLine()
@@ -244,7 +246,7 @@ Partial Module FL3LCom
         Catch ex As Exception
             MsgBox("構造ファイルを読み込めません！", MsgBoxStyle.OkOnly, "データエラー")
             fid.Close()
-            Exit Sub
+            Throw
         End Try
 
         If aa <> "" Then Title = aa

@@ -20,6 +20,7 @@ Partial Module FL3LCom
         If kind > 0 Then
             gr.DrawPolygon(System.Drawing.Pens.Black, bspointX)
         End If
+        brush.Dispose()
 
     End Sub
 #End Region
@@ -230,6 +231,7 @@ Partial Module FL3LCom
                 Next
             End If
         End If
+        fnt1.Dispose() : fnts.Dispose()
 
     End Sub
 #End Region

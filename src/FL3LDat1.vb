@@ -39,7 +39,10 @@ Public Class FL3LDat1
     '
     If Mstat = 0 Then
       Header = "＊＊ 速度・圧力等の出力 ＊＊"
-      While Not Fs = Header : Fs = srF1.ReadLine : End While
+      While Not Fs = Header
+        ' A file without the header ends the search with an error instead of reading on past its end.
+        Fs = srF1.ReadLine : If Fs Is Nothing Then srF1.Close() : Throw New IO.EndOfStreamException(Header)
+      End While
       Fs = srF1.ReadLine
       For Np = 1 To Npoint
         ' Tfp holds three values per node, in Tfp(3*Np-2) to Tfp(3*Np). For example, node 2 fills
@@ -70,7 +73,9 @@ Public Class FL3LDat1
       Next Np
     End If
     Header = "＊＊ 要素面の流出入量の出力 ＊＊"
-    While Not Fs = Header : Fs = srF1.ReadLine : End While
+    While Not Fs = Header
+      Fs = srF1.ReadLine : If Fs Is Nothing Then srF1.Close() : Throw New IO.EndOfStreamException(Header)
+    End While
     Fs = srF1.ReadLine
     While True
       ' The flux list ends at the first row whose first field has 7 or more characters. A negative
@@ -98,7 +103,10 @@ Public Class FL3LDat1
     '
     Dim srF1 As New System.IO.StreamReader(fxx)
     Header = "＊＊ 節点の結果出力 ＊＊"
-    While Not Fs = Header : Fs = srF1.ReadLine : End While : Fs = srF1.ReadLine
+    While Not Fs = Header
+      Fs = srF1.ReadLine : If Fs Is Nothing Then srF1.Close() : Throw New IO.EndOfStreamException(Header)
+    End While
+    Fs = srF1.ReadLine
     For Np = 1 To Npoint
       Ich = 3 * Np - 2
       Fs = srF1.ReadLine
@@ -110,7 +118,9 @@ Public Class FL3LDat1
       Tfp(Ich + 2) = CSng(SplitString(4))
     Next Np
     Header = "＊＊ 要素面の流出入量の出力 ＊＊"
-    While Not Fs = Header : Fs = srF1.ReadLine : End While
+    While Not Fs = Header
+      Fs = srF1.ReadLine : If Fs Is Nothing Then srF1.Close() : Throw New IO.EndOfStreamException(Header)
+    End While
     Fs = srF1.ReadLine
     While True
       Fs = srF1.ReadLine : SplitString = Fs.Split(CChar(",")) : If Len(SplitString(0)) >= 7 Then Exit While
@@ -350,8 +360,13 @@ Public Class FL3LDat1
     End Try
     If KOinp2 < 0 Then KfileOK = 0 : MsgBox("構造データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー") : Exit Sub
     If KOinp2 > 0 Then Title = Fstruct2
-    ' Fm is cleared so Button3 builds a new save name from the structure file.
-    If KindFLSet > 0 Then FLSetData() : Fm = "" : KdataChange = 1 : Nflowb = Nflow
+    ' Fm is cleared so Button3 builds a new save name from the structure file. A results file
+    ' that cannot be read keeps this form open, with the start points as they were.
+    Try
+      If KindFLSet > 0 Then FLSetData() : Fm = "" : KdataChange = 1 : Nflowb = Nflow
+    Catch ex As Exception
+      MsgBox("Flow3DLiq結果ファイルが間違っています！", MsgBoxStyle.OkOnly, "入力エラー") : Exit Sub
+    End Try
     '
     Dim FrmObj As New FL3LDat2() : FrmObj.Show()
     Me.Close()
@@ -365,8 +380,10 @@ Public Class FL3LDat1
   Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
     '
     Dim Fy2 As String = ""
+    Dim ic As Integer
     '  In the All File Save Clicked
-    SpecSet(0)
+    SpecSet(ic)
+    If ic > 0 Then Exit Sub
     If MsgBox("ファイルへ保存しますか？", MsgBoxStyle.YesNo, "ファイル保存") <> MsgBoxResult.Yes Then Exit Sub
     ' The default save name is the name returned by FileName plus "L.dat".
     If Fm = "" And Fstruct <> "" Then FileName(Fstruct, Fy2) : Fm = Fy2 + "L.dat"

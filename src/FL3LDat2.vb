@@ -19,9 +19,10 @@ Public Class FL3LDat2
 
     Private Sub CancelTreat()
         Dim n As Integer, m As Integer
-        ' Nothing to undo until a paste has filled DataBuf.
+        ' Nothing to undo until a paste has filled DataBuf. Lines added after the paste are not in
+        ' it and stay as they are.
         If DataBuf Is Nothing Then Exit Sub
-        For n = 1 To Nflow
+        For n = 1 To Math.Min(Nflow, UBound(DataBuf, 2) + 1)
             m = n - 1
             KFcolor(n) = Val(DataBuf(1, m))
             NPstart(n) = Val(DataBuf(2, m))
@@ -117,6 +118,8 @@ Public Class FL3LDat2
         DataGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         DataGrid1.DataSource = Dtx
         DataGrid1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.AllCells
+        ' Lines deleted since the paste can leave the remembered row past the last one.
+        If Inum >= DataGrid1.RowCount Then Inum = DataGrid1.RowCount - 1
         DataGrid1.FirstDisplayedScrollingRowIndex = Inum
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
 
@@ -183,6 +186,8 @@ Public Class FL3LDat2
             Next n
             Nflow = ncount
             Nflowb = ncount
+            ' The lines have moved, so a paste made before can no longer be undone line by line.
+            DataBuf = Nothing
         End If
 
     End Sub
@@ -214,12 +219,17 @@ Public Class FL3LDat2
 
         ic = DataGrid1.CurrentCell.ColumnIndex
         ir = DataGrid1.CurrentCell.RowIndex
+        ' Lines above the current row that the store below deletes (colour 0 or less) move it up.
+        For n = 0 To Math.Min(ir, Nflow) - 1
+            If Val(Dtx.Rows(n).Item(1)) <= 0 Then ir = ir - 1
+        Next n
         Inum = ir
         Jnum = ic
         ' Grid edits are stored first so they are not lost when the grid is rebuilt from the
-        ' arrays below.
+        ' arrays below; the grid is rebuilt at once, so that the snapshot holds the stored lines.
         Call LDatStore(kh)
         If kh < 0 Then Exit Sub
+        LDatDisp()
         kt = Nflow - 1
         ita = 5
 

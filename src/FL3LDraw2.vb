@@ -99,8 +99,8 @@ Public Class FL3LDraw2
     ''' <summary>
     ''' Copies grid edits back into the global flow arrays. Grid rows 0 to Ndata-1 map to flow
     ''' indices KDset(1..Ndata), and row Ndata is the blank add row. A colour of 0 or less marks a
-    ''' line for deletion. Sets kh to -1 on a bad node number, and returns at once without
-    ''' compacting.
+    ''' line for deletion. Sets kh to -1 on a bad node number, and returns at once with the lines
+    ''' not compacted.
     ''' </summary>
     Private Sub LDatStore(ByRef kh As Integer)
         Dim j, kdata, kcolor, Nh As Integer
@@ -167,6 +167,9 @@ Public Class FL3LDraw2
             Zstart(Nh) = Val(Dtx.Rows(Ndata)(5))
             If NPstart(Nh) > Npoint Then
                 MsgBox("節点番号が節点数" & Str(Npoint) & "を超えています！", MsgBoxStyle.OkOnly, "データエラー")
+                ' The lines go back as they were before the compaction, so that KDset and Nflow
+                ' still fit them when Set is pressed again.
+                KFcolor = KFtemp : NPstart = NPtemp : Xstart = Xtemp : Ystart = Ytemp : Zstart = Ztemp
                 kh = -1
                 Exit Sub
             ElseIf NPstart(Nh) > 0 Then
@@ -289,6 +292,7 @@ Public Class FL3LDraw2
         ' Saves pending grid edits first, because LsetCheck and LDatDisp rebuild the table and
         ' would discard them.
         Call LDatStore(kh)
+        If kh < 0 Then Exit Sub
         Call LDatAdd(mb)
         Call LsetCheck()
         Call LDatDisp()

@@ -1,10 +1,14 @@
 Partial Public Class FL3LMenu
 
     ''' <summary>
-    ''' Opens recent file i (1 to 6) through the same read path as MenuFile0, with InOut = 0, but
-    ''' without the unsaved-change prompt.
+    ''' Opens recent file i (1 to 6) through the same read path as MenuFile0, with InOut = 0, after
+    ''' the same unsaved-change prompt.
     ''' </summary>
     Private Sub UFileAOpen(ByVal i As Integer)
+        If KdataChange > 0 Then
+            If MsgBox(Fm + "ファイルが変更されていますが、保存なしでよいですか？", MsgBoxStyle.YesNo, "データ変更の警告") <> MsgBoxResult.Yes Then Exit Sub
+            KdataChange = 0
+        End If
         Fm = UFileA(i)
         InOut = 0
         Dim c2 As AnalDat6 = New AnalDat6

@@ -12,10 +12,11 @@ Public Class FL3LPos5
         Dim strs() As String
 
         ' With Mstat 0 the file must contain this marker, and one header line follows it before
-        ' the node rows.
+        ' the node rows; a file without it ends with an error instead of reading on past its end.
         If Mstat = 0 Then
             Do
                 instr = Filex.ReadLine
+                If instr Is Nothing Then Filex.Close() : Throw New IO.EndOfStreamException(fxx)
             Loop Until instr = "＊＊ 速度・圧力等の出力 ＊＊"
             instr = Filex.ReadLine
             For nkmp = 1 To Npoint
@@ -32,9 +33,10 @@ Public Class FL3LPos5
             fm = kset + 1
             Do
                 instr = Filex.ReadLine
+                If instr Is Nothing Then Filex.Close() : Throw New IO.EndOfStreamException(fxx)
                 strs = instr.Split(","c)
                 ' Only the header whose step number equals kset ends the search; headers for other
-                ' steps are passed over.
+                ' steps are passed over, and a file without it ends with an error.
                 If (strs(0) = "＜時間メッシュ番号、時間＞") Then
 
                     itmp1 = CType(strs(1), Integer)
@@ -72,6 +74,7 @@ c200:
         Dim Filex As New IO.StreamReader(fxx)
         Do
             instr = Filex.ReadLine
+            If instr Is Nothing Then Filex.Close() : Throw New IO.EndOfStreamException(fxx)
             If (instr = "＊＊ 節点の結果出力 ＊＊") Then Exit Do
         Loop
         instr = Filex.ReadLine
@@ -114,11 +117,17 @@ c200:
         ' Must come before either reader, which writes up to index 3*Npoint; index 0 stays unused.
         ReDim Tfp(3 * Npoint)
 
-        If (IncVisc = 0) Then
-            CfileInputIVU(Fy)
-        Else
-            CfileInput1U(Ktime, Fy)
-        End If
+        ' A results file that cannot be read is reported and this form stays open.
+        Try
+            If (IncVisc = 0) Then
+                CfileInputIVU(Fy)
+            Else
+                CfileInput1U(Ktime, Fy)
+            End If
+        Catch ex As Exception
+            MsgBox("Flow3DLiq結果ファイルが間違っています！", MsgBoxStyle.OkOnly, "入力エラー")
+            Exit Sub
+        End Try
         If (KindPost = 0) Then
             Dim fm6 As New FL3LPos6()
             fm6.Show()

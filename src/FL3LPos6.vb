@@ -436,6 +436,8 @@ Public Class FL3LPos6
             Do
                 Call VelCalc(ielem1, s, w, u, velx, vely, velz)     '流速計算
                 totv = Math.Sqrt(velx * velx + vely * vely + velz * velz)
+                ' Where the flow stands still, as on a wall, the line ends at this point.
+                If totv = 0 Then Exit Do
 
                 ' Scaling by 1/|v| makes every step DeltaStd long whatever the speed: DeltaStd 0.5
                 ' and v = (3, 4, 0) give dx 0.1 and a step of (0.3, 0.4, 0).
@@ -1030,6 +1032,7 @@ Public Class FL3LPos6
         ' Draw limits and the bitmap follow the picture box size, so both are rebuilt after it
         ' changes.
         Call DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Call InitDrawExe()
 
@@ -1082,6 +1085,8 @@ Public Class FL3LPos6
                     Ymb = e.Y
                     Xmouse(1) = Xmb
                     Ymouse(1) = Ymb
+                    Xmouse(0) = Xmb
+                    Ymouse(0) = Ymb
                     KmouseDrag = 1                                          ' クリック状態１
                 End If
             End If
@@ -1090,6 +1095,9 @@ Public Class FL3LPos6
             If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                 Xm0 = e.X                                                           'マウス座標を記録
                 Ym0 = e.Y
+                ' A release before any handled move then pans by nothing.
+                Xm1 = Xm0
+                Ym1 = Ym0
             End If
         End If
     End Sub
@@ -1128,7 +1136,10 @@ Public Class FL3LPos6
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
                         ' Corners are kept ordered so that Xmouse(1) ≤ Xmouse(2) and Ymouse(1) ≤
-                        ' Ymouse(2).
+                        ' Ymouse(2). The ordering may move the press point into Xmouse(2), so each
+                        ' move starts again from the press point kept in Xmouse(0), Ymouse(0).
+                        Xmouse(1) = Xmouse(0)
+                        Ymouse(1) = Ymouse(0)
                         If Xmouse(1) > Xmouse(2) Then
                             ktmp = Xmouse(1)
                             Xmouse(1) = Xmouse(2)
@@ -1269,7 +1280,9 @@ Public Class FL3LPos6
                 y1 = Ymouse(1)
                 x2 = Xmouse(2)
                 y2 = Ymouse(2)
-                If e.Button = Windows.Forms.MouseButtons.Left Then
+                ' Only a drawn rectangle (KmouseDrag 2) is offered for zooming; a plain click
+                ' redraws.
+                If e.Button = Windows.Forms.MouseButtons.Left And KmouseDrag > 1 Then
                     ' Style 4 asks Yes/No, and 6 is the Yes answer.
                     Np1 = MsgBox("選択領域を拡大しますか？", 4, "画像の拡大")   '拡大するか確認する
                     If Np1 = 6 Then                         '拡大
@@ -1313,6 +1326,7 @@ Public Class FL3LPos6
                     KmouseDrag = 1
                     InitFlag = 0
                     KparamChange = 1
+                    PicImage.Dispose()
                     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                     Call InitDrawExe()
                 End If
@@ -1389,6 +1403,7 @@ Public Class FL3LPos6
         Gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
 
         ' e.Graphics belongs to the print controller, which still ends the page with it.
+        fontTitle.Dispose() : font1.Dispose() : brush.Dispose()
     End Sub
 
     Private Sub FL3LPos6_Activated(sender As Object, e As EventArgs) Handles Me.Activated
@@ -1424,7 +1439,8 @@ Public Class FL3LPos6
     End Sub
 
     Private Sub FL3LPos6_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Indices 1 and 2 are used, for the start and end corners.
+        ' Indices 1 and 2 are used, for the start and end corners; 0 keeps the press point of a
+        ' zoom rectangle.
         Xmouse = New Single(2) {}
         Ymouse = New Single(2) {}
         If Kscreen = 0 Then                               '標準サイズの場合
@@ -1517,6 +1533,7 @@ Public Class FL3LPos6
             ' with the resized view.
             InitFlag = 2
             KparamChange = 1
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gx1 As Graphics = Graphics.FromImage(PictureBox1.Image)

@@ -277,7 +277,9 @@ Public Class FL3LPos7
                 VelCalc(ke, s1, t1, u1, vx, vy, vz)
                 v = Math.Sqrt(vx * vx + vy * vy + vz * vz)
                 ' Dividing by speed makes every step cover the same distance DeltaStd, and ds is
-                ' the time that step takes. v must not be zero.
+                ' the time that step takes. Where the flow stands still, as on a wall, the line
+                ' ends at this point.
+                If v = 0 Then Exit Do
                 ds = DeltaStd / v
                 x2 = x1 + vx * ds : y2 = y1 + vy * ds : z2 = z1 + vz * ds
                 FL3LCom.ElemCheck(ic, ke, s1, t1, u1, x2, y2, z2)
@@ -295,10 +297,10 @@ Public Class FL3LPos7
                             dx = x2 - x1 : dy = y2 - y1 : dz = z2 - z1
                             ds = Math.Sqrt(dx * dx + dy * dy + dz * dz) / v
                         Else   '流跡が見つからない場合
-                            ' Boundary not found: lowering k drops the step, so the k + 1 below
-                            ' rewrites the last point with no time added.
+                            ' Boundary not found: the line ends with the last point stored once
+                            ' more, with no time added.
                             x2 = x1 : y2 = y1 : z2 = z1
-                            k = k - 1 : ds = 0
+                            ds = 0
                         End If
                         kend = 1
                     Else
@@ -433,6 +435,9 @@ Public Class FL3LPos7
                 NPflow(k, j) = kp1
                 TimeSum(k, j) = TimeFlow(k, kp1)
                 kp1 = kp1 + ki
+                ' On a short line the rounded spacing can run past the last point; the points
+                ' left over wait there.
+                If kp1 > NFmax(k) Then kp1 = NFmax(k)
             Next j
             tt = TimeFlow(k, NFmax(k))
             If tt > FL3LCom.TimeMax Then FL3LCom.TimeMax = tt
@@ -772,6 +777,7 @@ Public Class FL3LPos7
                 Do
                 Loop While TimeLap(stime, Now()) <= TimeWait
                 'フレームの書き替え
+                PicImage.Dispose()
                 PicImage = New System.Drawing.Bitmap(PictureBox1.Width, PictureBox1.Height)
                 PictureBox1.Image = PicImage
                 Dim gr As Graphics
@@ -899,11 +905,13 @@ Public Class FL3LPos7
                 If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xmb = e.X : Ymb = e.Y
                     FL3LCom.Xmouse(1) = Xmb : FL3LCom.Ymouse(1) = Ymb
+                    FL3LCom.Xmouse(0) = Xmb : FL3LCom.Ymouse(0) = Ymb
                     KmouseDrag = 1
                 End If
             End If
         ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
-            If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then Xm0 = e.X : Ym0 = e.Y
+            ' Xm1 starts at the press point, so a release before any handled move pans by nothing.
+            If e.X > 0 And e.Y > 0 AndAlso e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then Xm0 = e.X : Ym0 = e.Y : Xm1 = Xm0 : Ym1 = Ym0
         End If
     End Sub
     Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
@@ -931,7 +939,9 @@ Public Class FL3LPos7
                         End If
                         Xmb = e.X : Ymb = e.Y
                         FL3LCom.Xmouse(2) = Xmb : FL3LCom.Ymouse(2) = Ymb
-                        ' Keep corner 1 at the top left.
+                        ' Keep corner 1 at the top left. The swap may move the press point into
+                        ' corner 2, so each move starts again from the press point in index 0.
+                        FL3LCom.Xmouse(1) = FL3LCom.Xmouse(0) : FL3LCom.Ymouse(1) = FL3LCom.Ymouse(0)
                         If FL3LCom.Xmouse(1) > FL3LCom.Xmouse(2) Then
                             jw = FL3LCom.Xmouse(1) : FL3LCom.Xmouse(1) = FL3LCom.Xmouse(2) : FL3LCom.Xmouse(2) = jw
                         End If
@@ -1033,7 +1043,9 @@ Public Class FL3LPos7
                 FL3LCom.DrawFocusRect(gr)
                 xa = FL3LCom.Xmouse(1) : ya = FL3LCom.Ymouse(1)
                 xb = FL3LCom.Xmouse(2) : yb = FL3LCom.Ymouse(2)
-                If e.Button = Windows.Forms.MouseButtons.Left Then
+                ' Only a drawn rectangle (KmouseDrag 2) is offered for zooming; a plain click
+                ' redraws.
+                If e.Button = Windows.Forms.MouseButtons.Left And KmouseDrag > 1 Then
                     ie = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
                     If ie = vbYes Then
                         ' Undo the on-screen pan and wheel zoom to get bitmap coordinates: with
@@ -1079,8 +1091,8 @@ Public Class FL3LPos7
             ' Commit the pan.
             Xmove = Xmove + Xm1 - Xm0 : Ymove = Ymove + Ym1 - Ym0
         End If
-        gr.Dispose()
 Exit001:
+        gr.Dispose()
     End Sub
     Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseWheel
         Dim jb As Integer, ib As Integer, jw As Integer, iw As Integer
@@ -1125,7 +1137,8 @@ Exit001:
         gr.DrawString(buf1, font2, brush1, 20, 100)
         ' Printed at 600 by 450 whatever the window size.
         gr.DrawImage(PictureBox1.Image, 20, 120, 600, 450)
-        gr.Dispose()
+        ' e.Graphics belongs to the print controller, which still ends the page with it.
+        font1.Dispose() : font2.Dispose() : brush1.Dispose()
     End Sub
     Private Sub FL3LPos7_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' A nonzero KE3DCut(1) triggers a full recentring redraw and is cleared so it acts once.

@@ -25,4 +25,22 @@ Public Class AnimationTests
                 Next
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub MorePointsThanALineCanSpaceOutStartOnIt()
+        Run(Sub()
+                LoadSample("pot")
+                PathLineTests.Specify(1)
+                Dim anim As FL3LPos7 = OpenForm(Of FL3LPos7)()
+                anim.TextBox5.Text = "60"
+                ' The first step of 開始: the moving points are spaced out along each line.
+                anim.InitialSetA()
+                Dim at(,) As Integer = Field(anim, "NPflow"), last() As Integer = Field(anim, "NFmax")
+                For i As Integer = 1 To Nflow
+                    For k As Integer = 1 To 60
+                        Assert.InRange(at(i, k), 0, last(i))
+                    Next
+                Next
+            End Sub)
+    End Sub
 End Class

@@ -63,4 +63,26 @@ Public Class DataEntryTests
                 Assert.Equal({0, 45, 49, 64, 68, 75, 79, 86, 101, 105}, NPstart)
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub AResultsFileWithoutItsMarkerIsReportedInsteadOfHangingAndTheGridDoesNotOpen()
+        Run(Sub()
+                Dim said As List(Of String) = Answer("OK", "OK")
+                For Each marker As String() In {New String() {"pot", "＊＊ 節点の結果出力 ＊＊"}, New String() {"visc", "＊＊ 速度・圧力等の出力 ＊＊"}}
+                    Dim bad As String = Altered(marker(0), Function(l) If(l = marker(1), Nothing, l))
+                    DfileInput2U(bad & ".dat")
+                    Fy = bad & ".rep"
+                    KindFLSet = 2
+                    Dim d As New FL3LDat1
+                    Within(Sub() Assert.Throws(Of EndOfStreamException)(Sub() d.FLSetData()))
+
+                    Nflow = 0
+                    d.Show()
+                    EnterData(bad, d.RadioButton3, "0", d)
+                    Assert.Equal(0, Nflow)
+                Next
+                Assert.Equal({"入力エラー", "入力エラー"}, said)
+                Assert.Empty(Application.OpenForms.OfType(Of FL3LDat2)())
+            End Sub)
+    End Sub
 End Class

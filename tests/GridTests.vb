@@ -40,4 +40,59 @@ Public Class GridTests
                 Assert.Equal({0.0F, y1, 0.0F}, {Xstart(1), Ystart(1), Xstart(2)})
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub CancelAfterANodeWasAddedPutsThePastedCellsBackAndKeepsTheNewLine()
+        Run(Sub()
+                LoadSample("pot")
+                Dim grid As New FL3LDat2
+                grid.Show()
+                grid.DataGrid1.CurrentCell = grid.DataGrid1.Item(3, 0)
+                Clipboard.SetText("1.5")
+                grid.Button4.PerformClick()
+                Answer("12|OK")
+                grid.Button6.PerformClick()
+                grid.Button5.PerformClick()
+                Assert.Equal(10, Nflow)
+                Assert.Equal({0.0F, 12}, {Xstart(1), NPstart(10)})
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PasteAfterLinesWereDeletedGoesToTheChosenLine()
+        Run(Sub()
+                LoadSample("pot")
+                Dim nodes() As Integer = NPstart.Clone()
+                Dim grid As New FL3LDat2
+                grid.Show()
+                grid.DataGrid1.Rows(0).Cells(1).Value = "0"
+                grid.DataGrid1.CurrentCell = grid.DataGrid1.Item(3, 3)
+                Clipboard.SetText("1.5")
+                grid.Button4.PerformClick()
+                Assert.Equal({8, nodes(4)}, {Nflow, NPstart(3)})
+                Assert.Equal(1.5F, Xstart(3))
+                grid.Button5.PerformClick()
+                Assert.Equal(nodes.Skip(2).ToArray(), NPstart.Skip(1).ToArray())
+                Assert.Equal(0.0F, Xstart(3))
+
+                ' Near the bottom, with more lines deleted above than are left below.
+                For n As Integer = 0 To 4
+                    grid.DataGrid1.Rows(n).Cells(1).Value = "0"
+                Next
+                grid.DataGrid1.CurrentCell = grid.DataGrid1.Item(3, 7)
+                grid.Button4.PerformClick()
+                Assert.Equal({3, nodes(9)}, {Nflow, NPstart(3)})
+                Assert.Equal(1.5F, Xstart(3))
+
+                ' Every line deleted after the paste, then a node added: the paste is no longer undone.
+                For n As Integer = 0 To 2
+                    grid.DataGrid1.Rows(n).Cells(1).Value = "0"
+                Next
+                Invoke(grid, "DataGrid1_MouseUp", grid.DataGrid1, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                Answer("12|OK")
+                grid.Button6.PerformClick()
+                grid.Button5.PerformClick()
+                Assert.Equal({0, 12}, NPstart)
+            End Sub)
+    End Sub
 End Class

@@ -40,14 +40,17 @@ Public Class MenuTests
     End Sub
 
     <Fact>
-    Public Sub Quit_WithUnsavedChangesAnsweredNo_KeepsRunning()
+    Public Sub QuitAndRecentFile_WithUnsavedChangesAnsweredNo_KeepTheData()
         Run(Sub()
                 Dim menu As New FL3LMenu
                 menu.Show()
                 KdataChange = 1
-                Dim said As List(Of String) = Answer("No")
+                UFileA(1) = "/d/aL.dat"
+                Dim said As List(Of String) = Answer("No", "No")
                 menu.menuEnd.PerformClick()
-                Assert.Equal({"データ変更の警告"}, said)
+                menu.UseFileA1.PerformClick()
+                Assert.Equal({"データ変更の警告", "データ変更の警告"}, said)
+                Assert.Empty(Application.OpenForms.OfType(Of AnalDat6)())
                 Assert.Equal(1, KdataChange)
                 KdataChange = 0
             End Sub)

@@ -58,4 +58,47 @@ Public Class PathLineTests
                 Next
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub AResultsFileWithoutItsMarkerIsReportedInsteadOfHanging()
+        Run(Sub()
+                ' The potential-flow results without the node marker.
+                LoadSample("pot")
+                Fy = Altered("pot", Function(l) If(l = "＊＊ 節点の結果出力 ＊＊", Nothing, l)) & ".rep"
+                Within(Sub() Assert.IsType(Of EndOfStreamException)(Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Invoke(New FL3LPos5, "CfileInputIVU", Fy)).InnerException))
+                Dim said As List(Of String) = Answer("OK", "OK", "OK")
+                Specify(0)
+
+                ' The viscous results without the flow-kind line and the velocity marker.
+                LoadSample("visc")
+                Fy = Altered("visc", Function(l) If(l = "等温流" Or l = "＊＊ 速度・圧力等の出力 ＊＊", Nothing, l)) & ".rep"
+                Within(Sub() CfileIn1U(Fy))
+                Within(Sub() Assert.IsType(Of EndOfStreamException)(Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Invoke(New FL3LPos5, "CfileInput1U", 0, Fy)).InnerException))
+                Specify(0)
+
+                ' The transient results without step 2.
+                LoadSample("visct")
+                Fy = Altered("visct", Function(l) If(l.StartsWith("＜時間メッシュ番号、時間＞,2,"), Nothing, l)) & ".rep"
+                Specify(0, "2")
+                Assert.Equal({"入力エラー", "入力エラー", "入力エラー"}, said)
+                Assert.Empty(Application.OpenForms.OfType(Of FL3LPos6)())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WhereTheFlowStandsStillALineEndsAtItsStart()
+        Run(Sub()
+                LoadSample("pot")
+                Fy = Altered("pot", Function(l) If(l.Split(","c).Length = 5 AndAlso IsNumeric(l.Split(","c)(0)), l.Split(","c)(0) & ",0,0,0,0", l)) & ".rep"
+                Specify(0)
+                Specify(1)
+                For Each view As Form In {OpenForm(Of FL3LPos6)(), OpenForm(Of FL3LPos7)()}
+                    Dim xf(,) As Single = Field(view, "Xflow"), last() As Integer = Field(view, "NFmax")
+                    For i As Integer = 1 To Nflow
+                        Assert.Equal(0, last(i))
+                        Assert.Equal(Xstart(i), xf(i, 0))
+                    Next
+                Next
+            End Sub)
+    End Sub
 End Class

@@ -10,11 +10,11 @@ Public Class SettingsFileTests
         Return d
     End Function
 
-    ''' <summary>A settings file naming the sample's files, with two start points.</summary>
-    Private Shared Function WriteSettings() As String
+    ''' <summary>A settings file naming the sample's files (or structure), with two start points.</summary>
+    Private Shared Function WriteSettings(Optional structureFile As String = Nothing) As String
         Dim name As String = Path.Combine(NewDir(), "sampleL.dat")
         File.WriteAllLines(name, {"プログラム名,Flow3DLine", "読み込み試験",
-            "［構造データファイル］," & Path.Combine(DataDir, "pot.dat"),
+            "［構造データファイル］," & If(structureFile, Path.Combine(DataDir, "pot.dat")),
             "［解析結果ファイル］," & Path.Combine(DataDir, "pot.rep"),
             "流跡線数, 2", "流跡線指定データ", " 1,  3,  45,  0,  .666667,  .25", " 2,  7,  0,  .5,  1,  .5"})
         Return name
@@ -93,6 +93,30 @@ Public Class SettingsFileTests
                 d.Button1.PerformClick()
                 Assert.Equal(2, Nflow)
                 Assert.Equal({name, "/d/bL.dat", Nothing}, UFileA.Skip(1).Take(3).ToArray())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Read_OfAnotherKindOfFileOrOfOneNamingARefusedStructure_KeepsTheDataAndTheName()
+        Run(Sub()
+                DirOpen = NewDir()
+                Dim name As String = WriteSettings()
+                Dialog(0, name)
+                Nflow = 0
+
+                ' A structure file of other elements than hexahedra.
+                Dim other As String = Path.Combine(NewDir(), "quad.dat")
+                File.WriteAllLines(other, File.ReadAllLines(Path.Combine(DataDir, "pot.dat")).Select(Function(l, i) If(i = 1, "要素の種類,1", l)))
+                Dim said As List(Of String) = Answer("OK", "OK", "OK", "OK", "OK")
+                Dim d As AnalDat6 = Dialog(0, WriteSettings(other))
+                Assert.False(d.IsDisposed)
+                ' The structure file itself in place of a settings file.
+                Dialog(0, Path.Combine(DataDir, "pot.dat"))
+                Assert.Equal({"データエラー", "データエラー", "ファイルエラー", "データエラー", "ファイルエラー"}, said)
+                Assert.Equal(0, Nflow)
+                Assert.Equal(name, Fm)
+                Assert.Equal(name, UFileA(1))
+                Assert.Equal(0, KindElem)
             End Sub)
     End Sub
 End Class

@@ -117,6 +117,41 @@ Public Module Ui
         KE3DCut(1) = 0
     End Sub
 
+    ''' <summary>
+    ''' Copies the sample's structure file to a new folder and writes its results file there with
+    ''' each line passed through change (Nothing drops the line); returns the path without ending.
+    ''' </summary>
+    Public Function Altered(name As String, change As Func(Of String, String)) As String
+        Dim d As String = Path.Combine(NewDir(), name)
+        File.Copy(Path.Combine(DataDir, name & ".dat"), d & ".dat")
+        File.WriteAllLines(d & ".rep", File.ReadAllLines(Path.Combine(DataDir, name & ".rep")).Select(change).Where(Function(l) l IsNot Nothing))
+        Return d
+    End Function
+
+    ''' <summary>
+    ''' Runs body on a thread of its own and throws again what it throws; a body still running
+    ''' after ten seconds hangs, and fails the test instead of stalling the run.
+    ''' </summary>
+    Public Sub Within(body As Action)
+        Dim err As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    body()
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                            End Sub)
+        t.IsBackground = True
+        t.Start()
+        If Not t.Join(TimeSpan.FromSeconds(10)) Then Throw New TimeoutException("the call hangs")
+        If err IsNot Nothing Then Throw New Exception(err.ToString())
+    End Sub
+
+    ''' <summary>Sends a mouse event of the picture box to the handler of the drawing form.</summary>
+    Public Sub Mouse(view As Form, handler As String, button As MouseButtons, x As Integer, y As Integer)
+        Invoke(view, "PictureBox1_Mouse" & handler, view.Controls.Find("PictureBox1", True)(0), New MouseEventArgs(button, 1, x, y, 0))
+    End Sub
+
     ''' <summary>Calls a private member of a form, such as an event handler.</summary>
     Public Function Invoke(target As Object, name As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, args)

@@ -68,4 +68,28 @@ Public Class ViewToolTests
                 Assert.True(Directory.GetFiles(folder, "*.pdf").Length > before)
             End Sub)
     End Sub
+
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub AZoomRectangleKeepsItsPressPoint_AClickDoesNotAskToZoom_AMiddleClickDoesNotPan(kind As Integer)
+        Run(Sub()
+                LoadSample("pot")
+                PathLineTests.Specify(kind)
+                Dim view As Form = Application.OpenForms.Cast(Of Form).Single(Function(f) TypeOf f Is FL3LPos6 Or TypeOf f Is FL3LPos7)
+                Mouse(view, "Down", MouseButtons.Left, 300, 300)
+                Mouse(view, "Move", MouseButtons.Left, 200, 250)
+                Mouse(view, "Move", MouseButtons.Left, 250, 260)
+                Assert.Equal({250.0F, 300.0F, 260.0F, 300.0F}, {Xmouse(1), Xmouse(2), Ymouse(1), Ymouse(2)})
+
+                Dim said As List(Of String) = Answer("No")
+                Mouse(view, "Down", MouseButtons.Left, 300, 300)
+                Mouse(view, "Up", MouseButtons.Left, 300, 300)
+                Assert.Empty(said)
+
+                Mouse(view, "Down", MouseButtons.Middle, 300, 300)
+                Mouse(view, "Up", MouseButtons.Middle, 302, 302)
+                Assert.Equal(0.0F, Field(view, "Xmove"))
+            End Sub)
+    End Sub
 End Class
