@@ -22,7 +22,7 @@ Public Class FL3LDat2
         ' Nothing to undo until a paste has filled DataBuf. Lines added after the paste are not in
         ' it and stay as they are.
         If DataBuf Is Nothing Then Exit Sub
-        For n = 1 To Math.Min(Nflow, UBound(DataBuf, 2) + 1)
+        For n = 1 To UBound(DataBuf, 2) + 1
             m = n - 1
             KFcolor(n) = Val(DataBuf(1, m))
             NPstart(n) = Val(DataBuf(2, m))
