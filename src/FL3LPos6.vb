@@ -1250,7 +1250,7 @@ Public Class FL3LPos6
                             ' With HFactor 2 and DistFactor 3, Eyeh/Rlenmodel = 2/3 and EyeAngle ≈
                             ' 33.7. The turn by hy is wrapped between a transform by 90 − EyeAngle
                             ' and its reverse.
-                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180 / 3.141593F
+                            EyeAngle = Math.Atan(Eyeh / Rlenmodel) * 180 / Pai
                             Call TmatrixCalE(90 - EyeAngle, 0, 0, TransMat)
                             Call TmatrixCalD(0, 0, hy, Dtmat)
 

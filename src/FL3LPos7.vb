@@ -1017,7 +1017,7 @@ Public Class FL3LPos7
                             ' Rotation about the line of sight: tilt by 90 minus the eye
                             ' elevation, turn by bu about Z, then tilt back. EyeAngle is in
                             ' degrees.
-                            FL3LCom.EyeAngle = Math.Atan(FL3LCom.Eyeh / FL3LCom.Rlenmodel) * 180 / 3.141593F
+                            FL3LCom.EyeAngle = Math.Atan(FL3LCom.Eyeh / FL3LCom.Rlenmodel) * 180 / FL3LCom.Pai
                             FL3LCom.TmatrixCalE(90 - FL3LCom.EyeAngle, 0, 0, FL3LCom.TransMat)
                             FL3LCom.TmatrixCalD(0, 0, bu, TmatA)
                             FL3LCom.TmatMulti(FL3LCom.TransMat, TmatA)
