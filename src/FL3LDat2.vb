@@ -280,8 +280,8 @@ Public Class FL3LDat2
             LDatStore(kh)
             If kh < 0 Then Exit Sub
         End If
-        Dim fchitem As FL3LDat1 = New FL3LDat1
-        fchitem.Show()
+        Dim FrmObj As FL3LDat1 = New FL3LDat1
+        FrmObj.Show()
         Close()
 
     End Sub
@@ -291,8 +291,8 @@ Public Class FL3LDat2
     ''' the arrays.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim fchitem As FL3LDat1 = New FL3LDat1
-        fchitem.Show()
+        Dim FrmObj As FL3LDat1 = New FL3LDat1
+        FrmObj.Show()
         Close()
     End Sub
 

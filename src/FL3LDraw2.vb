@@ -263,7 +263,7 @@ Public Class FL3LDraw2
         Me.Close()
     End Sub
 
-    Private Sub FL3DDraw2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FL3LDraw2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Call LsetCheck()
         Call LDatDisp()
     End Sub

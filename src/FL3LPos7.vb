@@ -792,7 +792,7 @@ Public Class FL3LPos7
         MsgBox("アニメーションが終了しました！", , "動作終了")
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim FL3LPos1 As New FL3LPos5 : FL3LPos1.Show() : Me.Close()
+        Dim FL3LPos51 As New FL3LPos5 : FL3LPos51.Show() : Me.Close()
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim i As Integer
@@ -1157,7 +1157,7 @@ Exit001:
         ' picture box focus for wheel events.
         If (e.Modifiers And Keys.Shift) = Keys.Shift Then KeyShift = 1
     End Sub
-    Private Sub FL3LPos6_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub FL3LPos7_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         KeyShift = 0
     End Sub
     Private Sub FL3LPos7_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
