@@ -195,7 +195,7 @@ Partial Module FL3LCom
                 list = frid.ReadLine().Split(",")
                 KsurfFlux(i, 1) = CInt(list(1))
                 KsurfFlux(i, 2) = CInt(list(2))
-                Pnorm(i) = CSng((list(3)))
+                Pnorm(i) = CSng(list(3))
             Next
         End If
 

@@ -280,7 +280,7 @@ Public Class FL3LDat1
       If KFLpoint(Np) <= 0 Then Continue For
       Icheck = Icheck + 1
       ' Colours cycle 1..10 in start-point order: the 10th point gets 10 and the 11th gets 1.
-      Isw = CInt(Icheck Mod 10)
+      Isw = Icheck Mod 10
       If Isw = 0 Then Isw = 10
       KFcolor(Icheck) = Isw
       NPstart(Icheck) = Np

@@ -5,9 +5,9 @@ Public Class FL3LPos5
     Private Sub CfileInput1U(ByVal kset As Integer, ByVal fxx As String)
         ProgressBar1.Visible = True
         Dim instr, msg As String
-        Dim itmp1, itm As Integer
+        Dim itm As Integer
         Dim i1, idr, nkmp As Integer
-        Dim fm, ftm As Single
+        Dim ftm As Single
         Dim Filex As New IO.StreamReader(fxx)
         Dim strs() As String
 
@@ -30,24 +30,14 @@ Public Class FL3LPos5
                 Tfp(idr + 2) = CType(strs(3), Single)
             Next nkmp
         Else
-            fm = kset + 1
             Do
                 instr = Filex.ReadLine
                 If instr Is Nothing Then Filex.Close() : Throw New IO.EndOfStreamException(fxx)
                 strs = instr.Split(","c)
                 ' Only the header whose step number equals kset ends the search; headers for other
                 ' steps are passed over, and a file without it ends with an error.
-                If (strs(0) = "＜時間メッシュ番号、時間＞") Then
-
-                    itmp1 = CType(strs(1), Integer)
-                    If (itmp1 <> kset) Then
-                        GoTo c100
-                    End If
-                    GoTo c200
-                End If
-c100:
+                If (strs(0) = "＜時間メッシュ番号、時間＞") AndAlso (CType(strs(1), Integer) = kset) Then Exit Do
             Loop
-c200:
             ' Two lines lie between the matching step header and the first node row.
             instr = Filex.ReadLine
             instr = Filex.ReadLine
@@ -92,19 +82,11 @@ c200:
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim itmp1 As Integer
-        Dim errmsg As String
         If (Mstat > 0) Then
-            errmsg = ""
-            itmp1 = 0
             ' The step must lie between 1 and Ntime.
             Ktime = CType(Val(TextBox2.Text), Integer)
             If (Ktime < 1 Or Ktime > Ntime) Then
-                errmsg = "指定の計算メッシュ番号がオーバーです！"
-                itmp1 = 1
-            End If
-            If (itmp1 > 0) Then
-                MsgBox(errmsg, MsgBoxStyle.OkOnly, "入力エラー")
+                MsgBox("指定の計算メッシュ番号がオーバーです！", MsgBoxStyle.OkOnly, "入力エラー")
                 Exit Sub
             End If
         End If
@@ -184,24 +166,16 @@ c200:
     End Sub
 
     Private Sub TextBox2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox2.KeyPress
-        Dim itmp1 As Integer
         Dim ftm As Single
-        Dim errmsg As String
-        errmsg = ""
-        itmp1 = 0
 
         ' Enter only refreshes the time label; Button1 checks the step again before reading.
         If (e.KeyChar = vbCr) Then
             Ktime = CType(Val(TextBox2.Text), Integer)
             If (Ktime > Ntime) Then
-                errmsg = "指定の計算メッシュ番号がオーバーです！"
-                itmp1 = 1
+                MsgBox("指定の計算メッシュ番号がオーバーです！", MsgBoxStyle.OkOnly, "入力エラー")
             Else
                 ftm = TimeMax * Ktime / Ntime
                 Label7.Text = "上記指定時の時間は" + Str(ftm)
-            End If
-            If (itmp1 > 0) Then
-                MsgBox(errmsg, MsgBoxStyle.OkOnly, "入力エラー")
             End If
         End If
     End Sub
