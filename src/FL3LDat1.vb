@@ -28,7 +28,7 @@ Public Class FL3LDat1
   '---------------------------------------------------------------------------
   Private Sub CfileInput2U(ByVal fxx As String)
     Dim Fs, Header As String
-    Dim Nflow2, Np As Integer, Kp, Icord, KsurfNo1, KsurfNo2 As Integer
+    Dim Np As Integer, Kp, Icord, KsurfNo1, KsurfNo2 As Integer
     Dim Ivisc, Ich As Integer
     Dim SplitString() As String
     '
@@ -184,8 +184,8 @@ Public Class FL3LDat1
   End Sub
   ''---------------------------------------------------------------------------
   Public Sub FLSetData()
-    Dim Np, Icheck, IcheckEnd, Is_, Icord, IselemC, Kdoor, Kdoorb As Integer
-    Dim IvisC, NdoorS, KsurfNo1, KsurfNo2, IvisP, Ielem As Integer
+    Dim Np, Icheck, Is_, Kdoor, Kdoorb As Integer
+    Dim IvisC, IvisP, Ielem As Integer
     '
     '  Initial Data Setting for 3-D flow line
     '   (Ver.020319)

@@ -4,10 +4,8 @@ Public Class FL3LPos5
 
     Private Sub CfileInput1U(ByVal kset As Integer, ByVal fxx As String)
         ProgressBar1.Visible = True
-        Dim instr, msg As String
-        Dim itm As Integer
-        Dim i1, idr, nkmp As Integer
-        Dim ftm As Single
+        Dim instr As String
+        Dim idr, nkmp As Integer
         Dim Filex As New IO.StreamReader(fxx)
         Dim strs() As String
 
@@ -57,7 +55,7 @@ Public Class FL3LPos5
 
     Private Sub CfileInputIVU(ByVal fxx As String)
 
-        Dim instr, msg As String
+        Dim instr As String
         Dim nkmp, idr As Integer
         Dim strs() As String
 

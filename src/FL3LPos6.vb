@@ -32,9 +32,9 @@ Public Class FL3LPos6
         '  x2,y2,z2   (Input)  線分端点２の座標
         '  xc,yc,zc   (Output)　交点のXYZ座標
         '  s,w,u      境界近傍では 1 を返す
-        Dim ii, ic, j, k, Nel As Integer
+        Dim ii, ic, k, Nel As Integer
         Dim dx, dy, dz, sdx, swy, suz, delx As Single
-        Dim s, t, u, su, st, sw, s2, t2, u2, sc, tc, uc As Single
+        Dim s, t, u, s2, t2, u2, sc, tc, uc As Single
         If KindElem = 0 Then Nel = 20
         delx = DeltaStd * 0.001         'デルタ表面より近傍であれば交点とみなす（グラ考
 
@@ -111,7 +111,7 @@ Public Class FL3LPos6
     Private Sub Debug1(ByVal k As Integer, ByVal nx As Integer)
         Dim IPutFile As String
         Dim StrLine As String = ""
-        Dim istr1, ix, IFileNo As Integer
+        Dim ix, IFileNo As Integer
         IFileNo = FreeFile()
         IPutFile = DirOpen & "\Fl3LPos6debug.dat"
         FileOpen(IFileNo, IPutFile, OpenMode.Output)
@@ -148,9 +148,8 @@ Public Class FL3LPos6
         '  機能:描画実行（初期設定・視点から見たデータへの座標変換・描画)
         '
         Dim i, ie, ix, iflow, itmp1 As Integer
-        Dim k1, k2, Na As Integer
-        Dim Str1, Str2, Lab1Buf, Lab3Buf As String
-        Dim rlenscreen, xr, yr, xra, yra, Rlen, rlenx, Xrang, Yrang As Single
+        Dim Str1 As String
+        Dim rlenscreen, xr, yr, Rlen, rlenx, Xrang, Yrang As Single
         xr = gr.DpiX
         yr = gr.DpiY
         Xrang = Xupper - Xlower
@@ -411,8 +410,8 @@ Public Class FL3LPos6
         '  機能:流跡線の計算
         '  ik :(Output)  1:正常  0 or エラー
         Application.DoEvents()
-        Dim iflow, ielem1, ielem2, ic, ic2, icc, i, j, iend, nx As Integer
-        Dim velx, vely, velz, xs, yw, zu, xv, yv, zv, xc, yc, zc, totv As Single
+        Dim iflow, ielem1, ielem2, ic, ic2, icc, iend, nx As Integer
+        Dim velx, vely, velz, xs, yw, zu, xc, yc, zc, totv As Single
         Dim dx, xp, yp, zp, s, w, u As Single       'dxは局所座標（内容積座標)での1step増分
 
         For iflow = 1 To Nflow              '流跡線の計算手順(No)
@@ -503,19 +502,13 @@ Public Class FL3LPos6
                     ByVal rlenscreen As Single)
         '  機能:流跡線の表示
         '  入力:rlenscreen  (Single)  画面での最大軸方向長さ
-        Dim nap, i, ix, ie, iflow, ic1, ic2 As Integer
-        Dim nx, iarrow As Integer
-        Dim xmin1, xmax1, zmin1, zmax1 As Single
-        Dim xp, yp, zp, hm As Single
+        Dim ix, ie, iflow, ic1 As Integer
+        Dim nx As Integer
+        Dim yp, zp, hm As Single
         Dim xs1, zs1 As Single
         Dim xb1, zb1 As Single
-        Dim xo, zo As Single
         Dim hscale As Single
-        Dim Na, Np As Integer
         Dim px4(7), pz4(7), wx(7), wz(7) As Single
-        Dim p1, p2 As Point
-        Dim flaggreen, flagblue, flagpurple, flagP1, flagP2 As Boolean
-        Dim atr As Integer
         '  流跡線描画用ペンの設定
         Dim pen As New Pen(Color.Blue)              '描画用ペン
         pen.Width = LineWidth
@@ -697,9 +690,9 @@ Public Class FL3LPos6
         '   機能:面の中の要素を描画(スピード重視)
         '   入力:k1,k2     (Integer)  表示要素範囲
         '           全要素表示の時(KrearTreat=0)はdrawElemの配列には全て1が入っている
-        Dim ie, i, n, ic, j, Ns, Nel, iut, NPsf, ibc As Integer
-        Dim Nsurf, KryD, kota, Nside, NPside As Integer
-        Dim x1, y1, zb1, x2, y2, zb2 As Single
+        Dim ie, i, n, ic, j, Ns, ibc As Integer
+        Dim Nsurf, Nside, NPside As Integer
+        Dim x1, y1, x2, y2 As Single
         If KindElem = 0 Then
             Ns = 6
             NPside = 8
@@ -1064,7 +1057,6 @@ Public Class FL3LPos6
 
     Private Sub PictureBox1_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseDown
         '　左クリックの場合は矩形指示開始, 中クリックはパン(ドラッグ）開始
-        Dim xr, yr As Single
         If e.Button = Windows.Forms.MouseButtons.Left Then                          '左クリック
             ' Both corners start at the press point, so a click without movement gives zero drag
             ' and no rotation.
@@ -1110,8 +1102,7 @@ Public Class FL3LPos6
 
     Private Sub PictureBox1_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseMove
         '  左クリックであれば矩形指示、中クリックであればパン（ドラッグ移動）
-        Dim dx, dy, xr, yr, ktmp As Integer
-        Dim hx, hy, angleH As Single
+        Dim ktmp As Integer
         If e.Button = Windows.Forms.MouseButtons.Left Then                          '左クリック
             If KeyShift > 0 Then                                                        'シフトキー押下で回転状態
                 If e.X <> Xmb Or e.Y <> Ymb Then
@@ -1186,16 +1177,13 @@ Public Class FL3LPos6
         End If
     End Sub
     Private Sub PictureBox1_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox1.MouseUp
-        Dim Str1 As String
-        Dim i, j, ic, iad, dx, dy, isel, ikey1, ix1, ix2, iy1, iy2, Np1, ie, Kself As Integer
+        Dim ic, dx, dy, Np1, ie As Integer
         Dim KE1bak, KE2bak As Integer
-        Dim xt As Single
         Dim hx, hy, angleH As Single
-        Dim xt1, yt1, xt2, yt2, areax, areay As Integer
-        Dim x1, x2, x3, x4 As Single
-        Dim y1, y2, y3, y4 As Single
+        Dim x1, x2 As Single
+        Dim y1, y2 As Single
         Dim Dtmat(4, 4) As Single
-        Dim nax, iret As Integer
+        Dim nax As Integer
         Dim gx1 As Graphics
         gx1 = PictureBox1.CreateGraphics
         If e.Button = Windows.Forms.MouseButtons.Left Then

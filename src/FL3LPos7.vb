@@ -22,8 +22,8 @@ Public Class FL3LPos7
     ''' the start point is not found in ie.
     ''' </summary>
     Private Sub CrossPoint(ByRef icc As Integer, ByVal ie As Integer, ByVal x1 As Single, ByVal y1 As Single, ByVal z1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal z2 As Single, ByRef xc As Single, ByRef yc As Single, ByRef zc As Single)
-        Dim ic As Integer, j As Integer, ke As Integer, kp As Integer, kp1 As Integer, neb As Integer
-        Dim dx As Single, dy As Single, dz As Single, pv As Single, qv As Single, rv As Single
+        Dim j As Integer, ke As Integer, kp As Integer, kp1 As Integer, neb As Integer
+        Dim dx As Single, pv As Single, qv As Single, rv As Single
         Dim s1 As Single, t1 As Single, u1 As Single, s2 As Single, t2 As Single, u2 As Single, smid As Single, tmid As Single, umid As Single
         If FL3LCom.KindElem = 0 Then
             neb = 20
@@ -99,7 +99,7 @@ Public Class FL3LPos7
     End Sub
     Private Sub DrawExecute(ByRef gr As Graphics)
         TextInputAll2()
-        Dim buf1 As String, j As Integer, k As Integer, ke As Integer, ks As Integer
+        Dim buf1 As String, j As Integer, k As Integer, ks As Integer
         Dim dpix As Single = gr.DpiX, dpiy As Single = gr.DpiY, eyedis As Single
         Dim rlenx As Single = FL3LCom.Xupper - FL3LCom.Xlower, rleny As Single = FL3LCom.Yupper - FL3LCom.Ylower
         Dim rlenscreen As Single
@@ -233,7 +233,7 @@ Public Class FL3LPos7
     ''' </summary>
     Private Sub ElemCheck2(ByRef ic As Integer, ByRef s As Single, ByRef t As Single, ByRef u As Single, ByVal xb As Single, ByVal yb As Single, ByVal zb As Single)
         Dim icount As Integer, imax As Integer = 100
-        Dim dsa As Single, dta As Single, dua As Single
+        Dim dsa As Single, dta As Single
         ic = 0
         FL3LCom.KHSolver(icount, imax, dsa, dta, s, t, u, xb, yb, zb)
         If s > -1.001 And s < 1.001 AndAlso t > -1.001 And t < 1.001 AndAlso u > -1.001 And u < 1.001 Then ic = 1
@@ -258,8 +258,8 @@ Public Class FL3LPos7
     Private Sub FlowLineCalc2(ByRef ik As Integer)
         Dim j As Integer, k As Integer, ic As Integer, ie As Integer, jc As Integer, je As Integer, ke As Integer, kend As Integer
         Dim dx As Single, dy As Single, dz As Single, ds As Single
-        Dim vx As Single, vy As Single, vz As Single, v As Single, w1 As Single, w2 As Single
-        Dim s1 As Single, t1 As Single, u1 As Single, s2 As Single, t2 As Single, u2 As Single
+        Dim vx As Single, vy As Single, vz As Single, v As Single
+        Dim s1 As Single, t1 As Single, u1 As Single
         Dim x1 As Single, y1 As Single, z1 As Single, x2 As Single, y2 As Single, z2 As Single, xd As Single, yd As Single, zd As Single
         Application.DoEvents()
         For j = 1 To FL3LCom.Nflow
@@ -317,8 +317,8 @@ Public Class FL3LPos7
         Next j
     End Sub
     Private Sub FlowLineDraw2(ByRef gr As Graphics, ByVal k1 As Integer, ByVal k2 As Integer, ByVal rlenscreen As Single)
-        Dim i As Integer, jc As Integer, je As Integer, p As Integer, pe As Integer, ic As Integer, iw As Single, j As Integer, k As Integer
-        Dim vx As Single, vy As Single, vz As Single, xw As Single, xw1 As Single, yw As Single, yw1 As Single, zw As Single, zw1 As Single
+        Dim i As Integer, jc As Integer, je As Integer, pe As Integer, ic As Integer, iw As Single, j As Integer, k As Integer
+        Dim vx As Single, xw As Single, xw1 As Single, yw As Single, yw1 As Single, zw As Single
         Dim brush2 As New SolidBrush(Color.White)
         Dim pen1 As New Pen(Color.Blue)
         pen1.Width = LineWidth
@@ -423,7 +423,7 @@ Public Class FL3LPos7
     ''' Assigning the quotient to an Integer rounds it.
     ''' </summary>
     Public Sub InitialSetA()
-        Dim j As Integer, k As Integer, ki As Integer, kp1 As Integer, kp2 As Integer
+        Dim j As Integer, k As Integer, ki As Integer, kp1 As Integer
         Dim tt As Single
         TextInputAnim()
         ReDim NPflow(FL3LCom.Nflow, NFdisp), TimeSum(FL3LCom.Nflow, NFdisp)
@@ -447,8 +447,8 @@ Public Class FL3LPos7
         DeltaTime = FL3LCom.TimeMax / NFrame
     End Sub
     Public Sub InitialSetS()
-        Dim k As Integer, ie As Integer, idim As Integer, kp As Integer
-        Dim zw As Single, dw As Single, xw As Single, yw As Single
+        Dim idim As Integer, kp As Integer
+        Dim zw As Single, dw As Single, xw As Single
         FL3LCom.AxisCheck(FL3LCom.KE1, FL3LCom.KE2, zw)
         dw = 0
         For idim = 1 To 3
@@ -543,8 +543,8 @@ Public Class FL3LPos7
     ''' element are outlined.
     ''' </summary>
     Private Sub SurfaceDraw2(ByRef gr As Graphics, ByVal k1 As Integer, ByVal k2 As Integer)
-        Dim i As Integer, j As Integer, iadd As Integer, iic As Integer, ie As Integer, k As Integer, k1ord As Integer, kp As Integer, je As Integer, kpd As Integer, kside As Integer, kpt As Integer
-        Dim ik As Integer, ne1 As Integer, ne2 As Integer, neb As Integer, nside As Integer
+        Dim i As Integer, j As Integer, iic As Integer, ie As Integer, k As Integer, k1ord As Integer, kp As Integer, kpd As Integer, kside As Integer, kpt As Integer
+        Dim ik As Integer, ne1 As Integer, neb As Integer, nside As Integer
         Dim bx As Single, by As Single, xw As Single, yw As Single, xw1 As Single, yw1 As Single
         If FL3LCom.KindElem = 0 Then ne1 = 6
         If FL3LCom.KindElem = 0 Then
@@ -918,7 +918,7 @@ Public Class FL3LPos7
         PictureBox1.Select()
     End Sub
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
-        Dim jw As Integer, iw As Integer
+        Dim jw As Integer
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If KeyShift > 0 Then
                 If e.X <> Xmb Or e.Y <> Ymb Then
@@ -978,7 +978,7 @@ Public Class FL3LPos7
         End If
     End Sub
     Private Sub PictureBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
-        Dim ics As Integer, inum As Integer, ie As Integer, je As Integer, ke As Integer, k As Integer
+        Dim ics As Integer, ie As Integer, je As Integer, k As Integer
         Dim xa As Single, ya As Single, xb As Single, yb As Single, bs As Single, bt As Single, bu As Single
         Dim TmatA(4, 4) As Single
         Dim gr As Graphics
